@@ -3,8 +3,8 @@ Imports System.Data.SqlClient, System.Globalization
 Public Class Form1
 
     ''' <summary>
-    ''' The grid is bound to BindingSource1 before any data exists, so columns appear once GetData
-    ''' sets the table.
+    ''' The grid is bound to BindingSource1 before any data exists; GetData binds it again once it
+    ''' sets the table, so that the columns appear.
     ''' </summary>
     Private Sub Form1_Load(ByVal sender As System.Object, _
             ByVal e As System.EventArgs) Handles MyBase.Load
@@ -19,13 +19,11 @@ Public Class Form1
     Private Sub GetData(ByVal selectCommand As String)
 
         Try
-            ' Specify a connection string.
-            ' Replace <SQL Server> with the SQL Server for your Northwind sample database.  
+            ' The connection string is the ConnectionString setting (app.config).
+            ' Point its Data Source at the SQL Server for your Northwind sample database.  
             ' Use Integrated Security=True if using SQL Server Express 
             ' or Use Integrated Security=True;User Instance=True for SQL Server Express.
-            Dim connectionString As String = "Integrated Security=SSPI;Persist Security Info=False;" & _
-                "Initial Catalog=Northwind;User ID=sa;password=;" & _
-                "Data Source=dbserver.example\VSDOTNET"
+            Dim connectionString As String = My.Settings.ConnectionString
 
             ' Create a new data adapter based on the specified query.
             Dim dataAdapter As New SqlDataAdapter(selectCommand, connectionString)
@@ -41,6 +39,9 @@ Public Class Form1
             ' Fill opens and closes the connection itself.
             dataAdapter.Fill(table)
             BindingSource1.DataSource = table
+            ' Bind the grid again so that it makes the new table's columns (Mono makes none otherwise).
+            DataGridView1.DataSource = Nothing
+            DataGridView1.DataSource = BindingSource1
 
             ' Resize the master DataGridView columns to fit the newly loaded data.
             DataGridView1.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCellsExceptHeader)
