@@ -34,8 +34,8 @@ def send_message(sock, payload, size=4096):
         sock.sendall(struct.pack(">BBHHBB", 0x04, last, len(chunk) + 8, 0, (n + 1) % 256, 0) + chunk)
 
 
-def done(status, count):
-    return struct.pack("<BHHQ", 0xFD, status, 0xC1, count)
+def done(status, count, command=0xC1):  # command 0xC1: a SELECT
+    return struct.pack("<BHHQ", 0xFD, status, command, count)
 
 
 def prelogin_reply():
@@ -95,7 +95,7 @@ def run_batch(database, lock, payload):
             cursor = database.execute(sql)
             rows = cursor.fetchall()
         if cursor.description is None:
-            return done(0x10 if cursor.rowcount >= 0 else 0, max(cursor.rowcount, 0))
+            return done(0x10 if cursor.rowcount >= 0 else 0, max(cursor.rowcount, 0), 0)
         return result_set([column[0] for column in cursor.description], rows)
     except sqlite3.Error as e:
         return error(str(e))
