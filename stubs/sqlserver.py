@@ -16,7 +16,7 @@ def b_varchar(text):
 
 def read_message(sock):
     """The type and payload of one client message, which may span packets; None at the end."""
-    payload, kind = b"", None
+    payload = b""
     while True:
         header = sock.recv(8, socket.MSG_WAITALL)
         if len(header) < 8:

@@ -7,16 +7,16 @@ Imports Xunit
 Public Class Form1Tests
 
     ''' <summary>
-    ''' Starts the SQL Server stand-in of stubs/ on a free port, running the given files, and points
+    ''' Starts the SQL Server stand-in of stubs/ on a free port, serving the given script of stubs/ (none: an empty database), and points
     ''' the program's ConnectionString setting at it.
     ''' </summary>
-    Private Shared Function StartServer(ByVal ParamArray stubFiles As String()) As Process
+    Private Shared Function StartServer(ByVal ParamArray script As String()) As Process
         Dim listener As New Sockets.TcpListener(IPAddress.Loopback, 0)
         listener.Start()
         Dim port As Integer = CType(listener.LocalEndpoint, IPEndPoint).Port
         listener.Stop()
         Dim stubs As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs"))
-        Dim server As Process = Process.Start("python3", String.Join(" ", stubFiles.Select(Function(s) """" & Path.Combine(stubs, s) & """")) & " " & port)
+        Dim server As Process = Process.Start("python3", String.Join(" ", {"sqlserver.py"}.Concat(script).Select(Function(s) """" & Path.Combine(stubs, s) & """")) & " " & port)
         Dim settingsType As Type = GetType(Form1).Assembly.GetType("bindingSourceDataGridView1.My.MySettings")
         Dim settings As SettingsBase = CType(settingsType.GetProperty("Default").GetValue(Nothing), SettingsBase)
         settings("ConnectionString") = "Initial Catalog=Northwind;User ID=sa;Password=;Data Source=127.0.0.1," & port
@@ -34,7 +34,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ShowsTheCustomersTable()
-        Dim server As Process = StartServer("sqlserver.py", "Northwind.sql")
+        Dim server As Process = StartServer("Northwind.sql")
         Try
             Using form As New Form1()
                 form.Show()
@@ -55,7 +55,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ShowsTheMessageAndAnEmptyGridWhenTheQueryFails()
-        Dim server As Process = StartServer("sqlserver.py")
+        Dim server As Process = StartServer()
         Dim boxes As Integer = 0
         Dim closer As New Timer With {.Interval = 200}
         AddHandler closer.Tick, Sub()
